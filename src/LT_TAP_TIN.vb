@@ -172,7 +172,7 @@ Public Class LT_TAP_TIN
                 System.IO.File.Copy(Nguon, Dich, Ghi_chong)
             Catch ex As Exception
                 H = False
-                MsgBox("Lỗi khi sao chép " & Nguon & "Đến " & Dich & vbCrLf & ex.Message)
+                MsgBox("Lỗi khi sao chép " & Nguon & " Đến " & Dich & vbCrLf & ex.Message)
             End Try
         End If
         Sao_chep = H

@@ -1,0 +1,148 @@
+Imports LUU_TRU
+Imports System.IO
+
+Public Class LT_TAP_TIN_Tests
+    Private Const Van_ban As String = "Tiếng Việt có dấu: ă â đ ê ô ơ ư, Ừ, Ậ. Một hai ba bốn năm sáu bảy tám chín mười."
+
+    <Fact>
+    Public Sub Chon_tap_tin_ghi_mo_trong_thu_muc_va_tra_ve_ten_da_go()
+        Dim P As String = Thu_muc_tam()
+        Dim Chon As String = Tra_loi_khi_mo(Sub(F)
+                                                Go_ten_tap_tin(F, "moi.txt")
+                                                Bam(F, "Save")
+                                            End Sub, Function() LT_TAP_TIN.Chon_tap_tin_ghi(P))
+        Assert.Equal(Path.Combine(P, "moi.txt"), Chon)
+        Assert.Equal("", Tra_loi_khi_mo(Sub(F) Bam(F, "Cancel"), Function() LT_TAP_TIN.Chon_tap_tin_ghi(P)))
+    End Sub
+
+    <Fact>
+    Public Sub Chon_tap_tin_doc_mo_trong_thu_muc_va_tra_ve_tap_tin_da_chon()
+        Dim P As String = Thu_muc_tam()
+        File.WriteAllText(Path.Combine(P, "co.txt"), "c")
+        Dim Chon As String = Tra_loi_khi_mo(Sub(F)
+                                                Go_ten_tap_tin(F, "co.txt")
+                                                Bam(F, "Open")
+                                            End Sub, Function() LT_TAP_TIN.Chon_tap_tin_doc(P))
+        Assert.Equal(Path.Combine(P, "co.txt"), Chon)
+    End Sub
+
+    <Fact>
+    Public Sub Ton_tai_phan_biet_tap_tin_co_va_khong_co()
+        Dim P As String = Path.Combine(Thu_muc_tam(), "a.txt")
+        Assert.False(LT_TAP_TIN.Ton_tai(P))
+        File.WriteAllText(P, "a")
+        Assert.True(LT_TAP_TIN.Ton_tai(P))
+    End Sub
+
+    <Fact>
+    Public Sub Van_ban_thuong_ghi_doc_nguyen_ven()
+        Dim P As String = Path.Combine(Thu_muc_tam(), "thuong.txt")
+        Assert.True(LT_TAP_TIN.Ghi_van_ban(P, Van_ban))
+        Assert.Equal(Van_ban, File.ReadAllText(P))
+        Assert.Equal(Van_ban, LT_TAP_TIN.Doc_van_ban(P))
+        Assert.Equal("", LT_TAP_TIN.Doc_van_ban(P & ".khong_co"))
+    End Sub
+
+    <Fact>
+    Public Sub Van_ban_ma_hoa_la_gzip_doi_cho_byte_0_10_voi_50_60()
+        Dim P As String = Thu_muc_tam()
+        Dim Co_co As String = Path.Combine(P, "co_co.dat")
+        Dim Theo_ten As String = Path.Combine(P, "Sach.MBook")
+        Assert.True(LT_TAP_TIN.Ghi_van_ban(Co_co, Van_ban, True))
+        Assert.True(LT_TAP_TIN.Ghi_van_ban(Theo_ten, Van_ban))
+
+        For Each Tap_tin As String In {Co_co, Theo_ten}
+            Dim B() As Byte = File.ReadAllBytes(Tap_tin)
+            Assert.True(B.Length > 60)
+            Assert.Equal(New Byte() {31, 139}, {B(50), B(51)})
+            For S As Integer = 0 To 10
+                Dim K As Byte = B(S) : B(S) = B(S + 50) : B(S + 50) = K
+            Next
+            Using Gz As New Compression.GZipStream(New MemoryStream(B), Compression.CompressionMode.Decompress), R As New StreamReader(Gz)
+                Assert.Equal(Van_ban, R.ReadToEnd())
+            End Using
+        Next
+        Assert.Equal(Van_ban, LT_TAP_TIN.Doc_van_ban(Co_co, True))
+        Assert.Equal(Van_ban, LT_TAP_TIN.Doc_van_ban(Theo_ten))
+
+        ' Under 51 bytes nothing is swapped.
+        LT_TAP_TIN.Ghi_van_ban(Co_co, "ngắn", True)
+        Dim Ngan() As Byte = File.ReadAllBytes(Co_co)
+        Assert.True(Ngan.Length < 51)
+        Assert.Equal(New Byte() {31, 139}, Ngan.Take(2))
+        Assert.Equal("ngắn", LT_TAP_TIN.Doc_van_ban(Co_co, True))
+    End Sub
+
+    <Fact>
+    Public Sub Doc_van_ban_ma_hoa_sai_dinh_dang_khong_hien_thong_bao()
+        Dim P As String = Path.Combine(Thu_muc_tam(), "thuong.txt")
+        File.WriteAllText(P, Van_ban)
+        Dim Co_cua_so As Boolean = False
+        Dim V As String = Tra_loi_khi_mo(Sub(F)
+                                             Co_cua_so = True
+                                             F.Close()
+                                         End Sub, Function() LT_TAP_TIN.Doc_van_ban_ma_hoa(P))
+        Assert.False(Co_cua_so)
+        Assert.Equal("False", V)
+    End Sub
+
+    <Fact>
+    Public Sub Thu_muc_cua_tap_tin_co_that()
+        Dim P As String = Thu_muc_tam()
+        Dim Tap_tin As String = Path.Combine(P, "a.txt")
+        File.WriteAllText(Tap_tin, "a")
+        Assert.Equal(P, LT_TAP_TIN.Thu_muc(Tap_tin))
+        Assert.Equal("", LT_TAP_TIN.Thu_muc(P))
+        Assert.Equal("", LT_TAP_TIN.Thu_muc(Path.Combine(P, "khong_co.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub Sao_chep_ghi_chong_mac_dinh_va_bo_qua_nguon_thieu()
+        Dim P As String = Thu_muc_tam()
+        Dim Nguon As String = Path.Combine(P, "nguon.txt"), Dich As String = Path.Combine(P, "dich.txt")
+        File.WriteAllText(Nguon, "moi")
+        File.WriteAllText(Dich, "cu")
+        Assert.True(LT_TAP_TIN.Sao_chep(Nguon, Dich))
+        Assert.Equal("moi", File.ReadAllText(Dich))
+
+        Dim Dich_khac As String = Path.Combine(P, "khac.txt")
+        Assert.True(LT_TAP_TIN.Sao_chep(Path.Combine(P, "khong_co.txt"), Dich_khac))
+        Assert.False(File.Exists(Dich_khac))
+    End Sub
+
+    <Fact>
+    Public Sub Sao_chep_khong_ghi_chong_bao_loi_va_tra_ve_False()
+        Dim P As String = Thu_muc_tam()
+        Dim Nguon As String = Path.Combine(P, "nguon.txt"), Dich As String = Path.Combine(P, "dich.txt")
+        File.WriteAllText(Nguon, "moi")
+        File.WriteAllText(Dich, "cu")
+        Dim Thong_bao As String = ""
+        Dim H As Boolean = Tra_loi_khi_mo(Sub(F)
+                                              Thong_bao = Noi_dung_thong_bao(F)
+                                              Bam(F, "OK")
+                                          End Sub, Function() LT_TAP_TIN.Sao_chep(Nguon, Dich, False))
+        Assert.False(H)
+        Assert.StartsWith("Lỗi khi sao chép " & Nguon & " Đến " & Dich & vbCrLf, Thong_bao)
+        Assert.Equal("cu", File.ReadAllText(Dich))
+    End Sub
+
+    <Fact>
+    Public Sub Chuoi_luu_tru_tra_ve_nhu_cu()
+        Assert.Equal(Van_ban, LT_TAP_TIN.Giai_ma_luu_tru(LT_TAP_TIN.Ma_hoa_luu_tru(Van_ban)))
+    End Sub
+
+    <Fact>
+    Public Sub Tao_tap_tin_MBook_ghi_xml_ma_hoa()
+        Dim P As String = Path.Combine(Thu_muc_tam(), "Sach.MBook")
+        LT_TAP_TIN.Tao_tap_tin_MBook(P, "Sach", "S01", "Truyện Kiều")
+        Dim D As New Xml.XmlDocument
+        D.LoadXml(LT_TAP_TIN.Doc_van_ban(P))
+        Dim Goc As Xml.XmlElement = D.DocumentElement
+        Assert.Equal("Sach", Goc.Name)
+        Assert.Equal("S01", Goc.GetAttribute("Ma_so"))
+        Assert.Equal("Truyện Kiều", Goc.GetAttribute("Ten"))
+        Assert.Equal(CStr(Today), Goc.GetAttribute("Ngay_tao_lap"))
+        Assert.Equal(CStr(Today), Goc.GetAttribute("Ngay_cap_nhat"))
+        Assert.Equal(New Byte() {31, 139}, File.ReadAllBytes(P).Skip(50).Take(2))
+    End Sub
+End Class
