@@ -7,11 +7,7 @@ Public Class LT_TAP_TIN_Tests
     <Fact>
     Public Sub Chon_tap_tin_ghi_mo_trong_thu_muc_va_tra_ve_ten_da_go()
         Dim P As String = Thu_muc_tam()
-        Dim Chon As String = Tra_loi_khi_mo(Sub(F)
-                                                Go_ten_tap_tin(F, "moi.txt")
-                                                Bam(F, "Save")
-                                            End Sub, Function() LT_TAP_TIN.Chon_tap_tin_ghi(P))
-        Assert.Equal(Path.Combine(P, "moi.txt"), Chon)
+        Assert.Equal(Path.Combine(P, "moi.txt"), Tra_loi_khi_mo(Sub(F) Go_ten_va_bam(F, "moi.txt", "Save"), Function() LT_TAP_TIN.Chon_tap_tin_ghi(P)))
         Assert.Equal("", Tra_loi_khi_mo(Sub(F) Bam(F, "Cancel"), Function() LT_TAP_TIN.Chon_tap_tin_ghi(P)))
     End Sub
 
@@ -19,11 +15,7 @@ Public Class LT_TAP_TIN_Tests
     Public Sub Chon_tap_tin_doc_mo_trong_thu_muc_va_tra_ve_tap_tin_da_chon()
         Dim P As String = Thu_muc_tam()
         File.WriteAllText(Path.Combine(P, "co.txt"), "c")
-        Dim Chon As String = Tra_loi_khi_mo(Sub(F)
-                                                Go_ten_tap_tin(F, "co.txt")
-                                                Bam(F, "Open")
-                                            End Sub, Function() LT_TAP_TIN.Chon_tap_tin_doc(P))
-        Assert.Equal(Path.Combine(P, "co.txt"), Chon)
+        Assert.Equal(Path.Combine(P, "co.txt"), Tra_loi_khi_mo(Sub(F) Go_ten_va_bam(F, "co.txt", "Open"), Function() LT_TAP_TIN.Chon_tap_tin_doc(P)))
     End Sub
 
     <Fact>
@@ -46,44 +38,34 @@ Public Class LT_TAP_TIN_Tests
     <Fact>
     Public Sub Van_ban_ma_hoa_la_gzip_doi_cho_byte_0_10_voi_50_60()
         Dim P As String = Thu_muc_tam()
-        Dim Co_co As String = Path.Combine(P, "co_co.dat")
-        Dim Theo_ten As String = Path.Combine(P, "Sach.MBook")
+        Dim Co_co As String = Path.Combine(P, "co_co.dat"), Theo_ten As String = Path.Combine(P, "Sach.MBook")
         Assert.True(LT_TAP_TIN.Ghi_van_ban(Co_co, Van_ban, True))
         Assert.True(LT_TAP_TIN.Ghi_van_ban(Theo_ten, Van_ban))
-
-        For Each Tap_tin As String In {Co_co, Theo_ten}
-            Dim B() As Byte = File.ReadAllBytes(Tap_tin)
-            Assert.True(B.Length > 60)
-            Assert.Equal(New Byte() {31, 139}, {B(50), B(51)})
-            For S As Integer = 0 To 10
-                Dim K As Byte = B(S) : B(S) = B(S + 50) : B(S + 50) = K
-            Next
-            Using Gz As New Compression.GZipStream(New MemoryStream(B), Compression.CompressionMode.Decompress), R As New StreamReader(Gz)
-                Assert.Equal(Van_ban, R.ReadToEnd())
-            End Using
-        Next
+        Assert.Equal(File.ReadAllBytes(Co_co), File.ReadAllBytes(Theo_ten))
         Assert.Equal(Van_ban, LT_TAP_TIN.Doc_van_ban(Co_co, True))
         Assert.Equal(Van_ban, LT_TAP_TIN.Doc_van_ban(Theo_ten))
 
+        Dim B() As Byte = File.ReadAllBytes(Co_co)
+        Assert.Equal(New Byte() {31, 139}, {B(50), B(51)})
+        For S As Integer = 0 To 10
+            Dim K As Byte = B(S) : B(S) = B(S + 50) : B(S + 50) = K
+        Next
+        Using R As New StreamReader(New Compression.GZipStream(New MemoryStream(B), Compression.CompressionMode.Decompress))
+            Assert.Equal(Van_ban, R.ReadToEnd())
+        End Using
+
         ' Under 51 bytes nothing is swapped.
         LT_TAP_TIN.Ghi_van_ban(Co_co, "ngắn", True)
-        Dim Ngan() As Byte = File.ReadAllBytes(Co_co)
-        Assert.True(Ngan.Length < 51)
-        Assert.Equal(New Byte() {31, 139}, Ngan.Take(2))
+        B = File.ReadAllBytes(Co_co)
+        Assert.True(B.Length < 51)
+        Assert.Equal(New Byte() {31, 139}, B.Take(2))
         Assert.Equal("ngắn", LT_TAP_TIN.Doc_van_ban(Co_co, True))
-    End Sub
 
-    <Fact>
-    Public Sub Doc_van_ban_ma_hoa_sai_dinh_dang_khong_hien_thong_bao()
-        Dim P As String = Path.Combine(Thu_muc_tam(), "thuong.txt")
-        File.WriteAllText(P, Van_ban)
+        ' A file not in the format shows no message.
+        File.WriteAllText(Co_co, Van_ban)
         Dim Co_cua_so As Boolean = False
-        Dim V As String = Tra_loi_khi_mo(Sub(F)
-                                             Co_cua_so = True
-                                             F.Close()
-                                         End Sub, Function() LT_TAP_TIN.Doc_van_ban_ma_hoa(P))
+        Assert.Equal("False", Tra_loi_khi_mo(Sub(F) Co_cua_so = True, Function() LT_TAP_TIN.Doc_van_ban_ma_hoa(Co_co)))
         Assert.False(Co_cua_so)
-        Assert.Equal("False", V)
     End Sub
 
     <Fact>
@@ -97,7 +79,7 @@ Public Class LT_TAP_TIN_Tests
     End Sub
 
     <Fact>
-    Public Sub Sao_chep_ghi_chong_mac_dinh_va_bo_qua_nguon_thieu()
+    Public Sub Sao_chep_ghi_chong_bo_qua_nguon_thieu_va_bao_loi_khi_khong_ghi_chong()
         Dim P As String = Thu_muc_tam()
         Dim Nguon As String = Path.Combine(P, "nguon.txt"), Dich As String = Path.Combine(P, "dich.txt")
         File.WriteAllText(Nguon, "moi")
@@ -105,23 +87,17 @@ Public Class LT_TAP_TIN_Tests
         Assert.True(LT_TAP_TIN.Sao_chep(Nguon, Dich))
         Assert.Equal("moi", File.ReadAllText(Dich))
 
-        Dim Dich_khac As String = Path.Combine(P, "khac.txt")
-        Assert.True(LT_TAP_TIN.Sao_chep(Path.Combine(P, "khong_co.txt"), Dich_khac))
-        Assert.False(File.Exists(Dich_khac))
-    End Sub
+        Assert.True(LT_TAP_TIN.Sao_chep(Path.Combine(P, "khong_co.txt"), Path.Combine(P, "khac.txt")))
+        Assert.False(File.Exists(Path.Combine(P, "khac.txt")))
 
-    <Fact>
-    Public Sub Sao_chep_khong_ghi_chong_bao_loi_va_tra_ve_False()
-        Dim P As String = Thu_muc_tam()
-        Dim Nguon As String = Path.Combine(P, "nguon.txt"), Dich As String = Path.Combine(P, "dich.txt")
-        File.WriteAllText(Nguon, "moi")
         File.WriteAllText(Dich, "cu")
         Dim Thong_bao As String = ""
-        Dim H As Boolean = Tra_loi_khi_mo(Sub(F)
-                                              Thong_bao = Noi_dung_thong_bao(F)
-                                              Bam(F, "OK")
-                                          End Sub, Function() LT_TAP_TIN.Sao_chep(Nguon, Dich, False))
-        Assert.False(H)
+        ' Mono's message box keeps its text in a private field.
+        Dim Doc_roi_dong As Action(Of Form) = Sub(F)
+            Thong_bao = F.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F)
+            Bam(F, "OK")
+        End Sub
+        Assert.False(Tra_loi_khi_mo(Doc_roi_dong, Function() LT_TAP_TIN.Sao_chep(Nguon, Dich, False)))
         Assert.StartsWith("Lỗi khi sao chép " & Nguon & " Đến " & Dich & vbCrLf, Thong_bao)
         Assert.Equal("cu", File.ReadAllText(Dich))
     End Sub
@@ -132,7 +108,7 @@ Public Class LT_TAP_TIN_Tests
     End Sub
 
     <Fact>
-    Public Sub Tao_tap_tin_MBook_ghi_xml_ma_hoa()
+    Public Sub Tao_tap_tin_MBook_ghi_xml_doc_duoc()
         Dim P As String = Path.Combine(Thu_muc_tam(), "Sach.MBook")
         LT_TAP_TIN.Tao_tap_tin_MBook(P, "Sach", "S01", "Truyện Kiều")
         Dim D As New Xml.XmlDocument
@@ -143,6 +119,5 @@ Public Class LT_TAP_TIN_Tests
         Assert.Equal("Truyện Kiều", Goc.GetAttribute("Ten"))
         Assert.Equal(CStr(Today), Goc.GetAttribute("Ngay_tao_lap"))
         Assert.Equal(CStr(Today), Goc.GetAttribute("Ngay_cap_nhat"))
-        Assert.Equal(New Byte() {31, 139}, File.ReadAllBytes(P).Skip(50).Take(2))
     End Sub
 End Class

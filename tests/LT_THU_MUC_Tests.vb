@@ -21,15 +21,10 @@ Public Class LT_THU_MUC_Tests
     Public Sub Danh_sach_tap_tin_chi_lay_cap_tren()
         Dim P As String = Thu_muc_tam()
         File.WriteAllText(Path.Combine(P, "a.txt"), "a")
-        File.WriteAllText(Path.Combine(P, "b.txt"), "b")
         Directory.CreateDirectory(Path.Combine(P, "con"))
         File.WriteAllText(Path.Combine(P, "con", "c.txt"), "c")
-
-        Dim Ds As ArrayList = LT_THU_MUC.Danh_sach_tap_tin(P)
-        Ds.Sort()
-        Assert.Equal({Path.Combine(P, "a.txt"), Path.Combine(P, "b.txt")}, Ds.Cast(Of String)())
-        Dim Dt As ArrayList = LT_THU_MUC.Danh_sach_tap_tin(P, True)
-        Assert.Equal({"a.txt", "b.txt"}, Dt.Cast(Of FileInfo)().Select(Function(F) F.Name).OrderBy(Function(N) N))
+        Assert.Equal({Path.Combine(P, "a.txt")}, LT_THU_MUC.Danh_sach_tap_tin(P).Cast(Of String)())
+        Assert.Equal("a.txt", Assert.IsType(Of FileInfo)(Assert.Single(LT_THU_MUC.Danh_sach_tap_tin(P, True))).Name)
         Assert.Empty(LT_THU_MUC.Danh_sach_tap_tin(Path.Combine(P, "khong_co")))
     End Sub
 
@@ -38,7 +33,6 @@ Public Class LT_THU_MUC_Tests
         Dim P As String = Thu_muc_tam()
         Directory.CreateDirectory(Path.Combine(P, "x", "chau"))
         File.WriteAllText(Path.Combine(P, "tap_tin.txt"), "t")
-
         Assert.Equal({Path.Combine(P, "x")}, LT_THU_MUC.Danh_sach_thu_muc_con(P).Cast(Of String)())
         Assert.Equal("x", Assert.IsType(Of DirectoryInfo)(Assert.Single(LT_THU_MUC.Danh_sach_thu_muc_con(P, True))).Name)
         Assert.Empty(LT_THU_MUC.Danh_sach_thu_muc_con(Path.Combine(P, "khong_co")))
@@ -46,16 +40,16 @@ Public Class LT_THU_MUC_Tests
 
     <Fact>
     Public Sub Chon_thu_muc_tra_ve_thu_muc_da_chon_hoac_rong_khi_huy()
-        ' Mono's folder tree can select a path below the home folder, not one in /tmp.
+        ' Mono's folder tree selects a path below the home folder, not one in /tmp.
         Dim P As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "LUU_TRU_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(P)
         Try
-            Dim Chon As String = Tra_loi_khi_mo(Sub(F)
-                                                    Dim Cay As Object = F.Controls.OfType(Of TreeView)().First()
-                                                    Cay.SelectedPath = P
-                                                    Bam(F, "OK")
-                                                End Sub, AddressOf LT_THU_MUC.Chon_thu_muc)
-            Assert.Equal(P, Chon)
+            Dim Chon_P As Action(Of Form) = Sub(F)
+                Dim Cay As Object = F.Controls.OfType(Of TreeView)().First()
+                Cay.SelectedPath = P
+                Bam(F, "OK")
+            End Sub
+            Assert.Equal(P, Tra_loi_khi_mo(Chon_P, AddressOf LT_THU_MUC.Chon_thu_muc))
             Assert.Equal("", Tra_loi_khi_mo(Sub(F) Bam(F, "Cancel"), AddressOf LT_THU_MUC.Chon_thu_muc))
         Finally
             Directory.Delete(P)
