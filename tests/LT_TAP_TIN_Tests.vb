@@ -1,6 +1,3 @@
-Imports LUU_TRU
-Imports System.IO
-
 Public Class LT_TAP_TIN_Tests
     Private Const Van_ban As String = "Tiếng Việt có dấu: ă â đ ê ô ơ ư, Ừ, Ậ. Một hai ba bốn năm sáu bảy tám chín mười."
 

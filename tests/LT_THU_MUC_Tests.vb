@@ -1,6 +1,3 @@
-Imports LUU_TRU
-Imports System.IO
-
 Public Class LT_THU_MUC_Tests
     <Fact>
     Public Sub Ton_tai_phan_biet_thu_muc_co_va_khong_co()
