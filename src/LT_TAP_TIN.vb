@@ -115,6 +115,7 @@ Public Class LT_TAP_TIN
             Dim FS As New System.IO.FileStream(Duong_dan, IO.FileMode.Open, IO.FileAccess.Read)
             Dim T(CInt(FS.Length) - 1) As Byte
             FS.Read(T, 0, FS.Length)
+            FS.Close()
             ' Must run before gunzip because the gzip header bytes sit among the swapped
             ' positions.
             Ma_hoa_nhi_phan(T)
@@ -124,10 +125,9 @@ Public Class LT_TAP_TIN
             Dim VR As New System.IO.StreamReader(GZ)
             H = VR.ReadToEnd
             VR.Close()
-            FS.Close()
         Catch ex As Exception
             ' Errors are not shown here, unlike the other readers.
-            H = False
+            H = ""
         End Try
         Doc_van_ban_ma_hoa = H
     End Function

@@ -58,10 +58,10 @@ Public Class LT_TAP_TIN_Tests
         Assert.Equal(New Byte() {31, 139}, B.Take(2))
         Assert.Equal("ngắn", LT_TAP_TIN.Doc_van_ban(Co_co, True))
 
-        ' A file not in the format shows no message.
+        ' A file not in the format reads as "" and shows no message.
         File.WriteAllText(Co_co, Van_ban)
         Dim Co_cua_so As Boolean = False
-        Assert.Equal("False", Tra_loi_khi_mo(Sub(F) Co_cua_so = True, Function() LT_TAP_TIN.Doc_van_ban_ma_hoa(Co_co)))
+        Assert.Equal("", Tra_loi_khi_mo(Sub(F) Co_cua_so = True, Function() LT_TAP_TIN.Doc_van_ban_ma_hoa(Co_co)))
         Assert.False(Co_cua_so)
     End Sub
 
