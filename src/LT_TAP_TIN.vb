@@ -90,9 +90,7 @@ Public Class LT_TAP_TIN
             FS.Close()
         Catch ex As Exception
             H = False
-            Dim T As String = "Lỗi ghi " & Duong_dan & vbCrLf
-            T = T & ex.Message
-            MsgBox(T)
+            MsgBox("Lỗi ghi " & Duong_dan & vbCrLf & ex.Message)
         End Try
         Ghi_van_ban_ma_hoa = H
     End Function
