@@ -107,7 +107,7 @@ Public Class LT_TAP_TIN
     End Function
 
     Public Shared Function Doc_van_ban_ma_hoa(ByVal Duong_dan As String) As String
-        Dim H As String
+        Dim V As String
         Try
             ' Doc tap tin nhi phan
             Dim FS As New System.IO.FileStream(Duong_dan, IO.FileMode.Open, IO.FileAccess.Read)
@@ -121,13 +121,13 @@ Public Class LT_TAP_TIN
             Dim MS As New System.IO.MemoryStream(T)
             Dim GZ As New System.IO.Compression.GZipStream(MS, System.IO.Compression.CompressionMode.Decompress)
             Dim VR As New System.IO.StreamReader(GZ)
-            H = VR.ReadToEnd
+            V = VR.ReadToEnd
             VR.Close()
         Catch ex As Exception
             ' Errors are not shown here, unlike the other readers.
-            H = ""
+            V = ""
         End Try
-        Doc_van_ban_ma_hoa = H
+        Doc_van_ban_ma_hoa = V
     End Function
 
     ''' <summary>
